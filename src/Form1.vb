@@ -143,7 +143,7 @@ Public Class Form1
                             ParentNode = LinkedNode.Parent
                             obj = LinkedNode.LinkObj
                             tmpNode = New LeafInfoNode(obj.gettext, obj)
-                            tvStructBrowser.Nodes.Remove(LinkedNode)
+                            ParentNode.Nodes.Remove(LinkedNode)
                             SortedInsertNode(ParentNode.Nodes, tmpNode)
                             tvStructBrowser.SelectedNode = tmpNode
                             tvStructBrowser.Focus()
