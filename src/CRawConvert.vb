@@ -14,7 +14,7 @@ Public Class CRawConvert
         <Runtime.InteropServices.FieldOffset(0)> Public ui16 As UInt16
         <Runtime.InteropServices.FieldOffset(0)> Public i32 As Int32
         <Runtime.InteropServices.FieldOffset(0)> Public ui32 As UInt32
-        <Runtime.InteropServices.FieldOffset(0)> Public i64 As UInt64
+        <Runtime.InteropServices.FieldOffset(0)> Public i64 As Int64
         <Runtime.InteropServices.FieldOffset(0)> Public f As Single
     End Structure
 
@@ -28,23 +28,22 @@ Public Class CRawConvert
     End Function
     Public Shared Function RawToFloat(ByVal i As Long) As Single
         Dim r As New RCvt
-        ' With default overflow checking, a negative i throws an OverflowException here.
-        r.i64 = CULng(i)
+        r.i64 = i
         Return r.f
     End Function
     Public Shared Function RawToInt32(ByVal i As Long) As Int32
         Dim r As New RCvt
-        r.i64 = CULng(i)
+        r.i64 = i
         Return r.i32
     End Function
     Public Shared Function RawToUInt32(ByVal i As Long) As UInt32
         Dim r As New RCvt
-        r.i64 = CULng(i)
+        r.i64 = i
         Return r.ui32
     End Function
     Public Shared Function RawToInt16(ByVal i As Long) As Int16
         Dim r As New RCvt
-        r.i64 = CULng(i)
+        r.i64 = i
         Return r.i16
     End Function
     ''' <summary>
@@ -52,12 +51,12 @@ Public Class CRawConvert
     ''' </summary>
     Public Shared Function RawToUInt16(ByVal i As Long) As UInt16
         Dim r As New RCvt
-        r.i64 = CULng(i)
+        r.i64 = i
         Return r.ui16
     End Function
     Public Shared Function RawToUInt8(ByVal i As Long) As Byte
         Dim r As New RCvt
-        r.i64 = CULng(i)
+        r.i64 = i
         Return r.ui8
     End Function
     '-------------------------------------------------------------------------------------------------------

@@ -136,7 +136,7 @@ Public Class Form1
                         ' A renamed part is taken out and put back through SortedInsertNode so the
                         ' Parts List stays in name order; selecting the new node fires
                         ' AfterSelect, which binds the grid again to the same object.
-                        If LinkedNode.LinkObj.GetType Is pickitDataFile.PartsList(0).GetType Then
+                        If LinkedNode.LinkObj.GetType Is GetType(DataFileAccess.DevicePartParams) Then
                             Dim ParentNode As LeafInfoNode
                             Dim obj As Object
                             Dim tmpNode As LeafInfoNode
@@ -175,19 +175,19 @@ Public Class Form1
                 ' The clone gets its own LinkObj from ObjectCopy rather than the original's, and
                 ' that object is what is added to the data lists.
                 tmpNode.LinkObj = ObjectCopy(LinkedNode.LinkObj)
-                If LinkedNode.LinkObj.GetType Is pickitDataFile.Families(0).GetType Then
+                If LinkedNode.LinkObj.GetType Is GetType(DataFileAccess.DeviceFamilyParams) Then
                     pickitDataFile.Families.Add(tmpNode.LinkObj)
                     ' The tree shows the copy just above the original, while the list gets it at
                     ' the end, so tree order and list order can differ for families and scripts.
                     LinkedNode.Parent.Nodes.Insert(LinkedNode.Index, tmpNode)
                 Else
-                    If LinkedNode.LinkObj.GetType Is pickitDataFile.PartsList(0).GetType Then
+                    If LinkedNode.LinkObj.GetType Is GetType(DataFileAccess.DevicePartParams) Then
                         pickitDataFile.PartsList.Add(tmpNode.LinkObj)
                         ' Parts are placed by name rather than next to the original.
                         SortedInsertNode(LinkedNode.Parent.Nodes, tmpNode)
 
                     Else
-                        If LinkedNode.LinkObj.GetType Is pickitDataFile.Scripts(0).GetType Then
+                        If LinkedNode.LinkObj.GetType Is GetType(DataFileAccess.DeviceScripts) Then
                             pickitDataFile.Scripts.Add(tmpNode.LinkObj)
                             LinkedNode.Parent.Nodes.Insert(LinkedNode.Index, tmpNode)
                         End If
@@ -240,13 +240,13 @@ Public Class Form1
                 ' Records the part count so that DisplayAfter can warn if a single removal changed
                 ' it by more than one.
                 LoadBefore()
-                If LinkedNode.LinkObj.GetType Is pickitDataFile.Families(0).GetType Then
+                If LinkedNode.LinkObj.GetType Is GetType(DataFileAccess.DeviceFamilyParams) Then
                     pickitDataFile.Families.Remove(LinkedNode.LinkObj)
                 Else
-                    If LinkedNode.LinkObj.GetType Is pickitDataFile.PartsList(0).GetType Then
+                    If LinkedNode.LinkObj.GetType Is GetType(DataFileAccess.DevicePartParams) Then
                         pickitDataFile.PartsList.Remove(LinkedNode.LinkObj)
                     Else
-                        If LinkedNode.LinkObj.GetType Is pickitDataFile.Scripts(0).GetType Then
+                        If LinkedNode.LinkObj.GetType Is GetType(DataFileAccess.DeviceScripts) Then
                             pickitDataFile.Scripts.Remove(LinkedNode.LinkObj)
                         Else
                             ' Return before the tree and the counts change, so an object of a type
@@ -390,6 +390,7 @@ Public Class Form1
         Dim status As DialogResult
         If pickitDataFile.FileData Is Nothing Then
             MsgBox("File is not loaded")
+            Return
         End If
         With dlgSaveFile
             .Filter = "XML Data Files (*.xml)|*.xml|All Files (*.*)|*.*"
@@ -430,8 +431,11 @@ Public Class Form1
 
             myFileStream = New IO.FileStream(dlgOpenFile.FileName, IO.FileMode.Open, IO.FileAccess.Read)
             ' Call the Deserialize method and cast to the object type.
-            myData = CType(mySerializer.Deserialize(myFileStream), DataFileAccess)
-            myFileStream.Close()
+            Try
+                myData = CType(mySerializer.Deserialize(myFileStream), DataFileAccess)
+            Finally
+                myFileStream.Close()
+            End Try
 
             ' The imported object replaces all data in memory, and the tree is rebuilt from it.
             pickitDataFile = myData

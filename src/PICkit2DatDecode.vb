@@ -28,8 +28,8 @@ Public Module PICkit2DatDecode
     Public Class DataFileAccess
         Public FileData() As Byte
         ''' <summary>
-        ''' One cursor is shared by reading and writing. WriteDeviceFile resets it to 0;
-        ''' ReadDeviceFile does not.
+        ''' One cursor is shared by reading and writing. WriteDeviceFile and ReadDeviceFile reset
+        ''' it to 0.
         ''' </summary>
         Public FilePointer As Integer = 0
         Public FileName As String = "No File Loaded"
@@ -593,8 +593,8 @@ Public Module PICkit2DatDecode
             Return True
         End Function
         ''' <summary>
-        ''' Loads the whole file into FileData, then decodes it from the current FilePointer,
-        ''' appending to Families, PartsList and Scripts. The order of the calls below is the file
+        ''' Loads the whole file into FileData, then decodes it from the start into emptied
+        ''' Families, PartsList and Scripts. The order of the calls below is the file
         ''' layout. It must match WriteDeviceFile exactly, since no field carries a tag or size.
         ''' </summary>
         Public Function ReadDeviceFile(ByVal DatFilename As String)
@@ -610,6 +610,8 @@ Public Module PICkit2DatDecode
             ' that field keeps its default value. The results are not checked here.
             FileData = IO.File.ReadAllBytes(DatFilename)
             FileName = DatFilename
+            FilePointer = 0
+            Families.Clear() : PartsList.Clear() : Scripts.Clear()
 
             '// Read Version Numbers
             ReadValue(Info.VersionMajor)
@@ -628,8 +630,7 @@ Public Module PICkit2DatDecode
             ' Device Family Array
             For i = 0 To Info.NumberFamilies - 1
                 ' The header counts decide how many records follow, and a count of zero skips the
-                ' section. Families(i) is the record just added only while the collection started
-                ' out empty.
+                ' section. Families(i) is the record just added, as the collection starts out empty.
                 Families.Add(New DeviceFamilyParams)
                 ' Passing a property ByRef makes Visual Basic copy the value in and write the
                 ' result back through the setter. That is how each decoded value reaches the

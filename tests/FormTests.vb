@@ -106,6 +106,14 @@ Public Class FormTests
         script.Script(9) = New myUInt16Converter().ConvertFromString("0xe8")
         RaiseValueChanged()
         Assert.Equal(10, script.ScriptLength.value)
+
+        ' A family is still renamed once every part is removed.
+        For Each name As String In Names("Parts List")
+            SelectNode("Parts List", 0)
+            MainForm.cmsRemoveRecord.PerformClick()
+        Next
+        EditField(SelectNode("Device Families", 0).LinkObj, "FamilyName", "Midrange")
+        Assert.Equal("Midrange", GroupNode("Device Families").Nodes(0).Text)
     End Sub
 
     <Fact>
@@ -157,22 +165,36 @@ Public Class FormTests
         saved.ReadDeviceFile(file)
         Assert.Equal({"PIC16F628A", "PIC12F508", "PIC16F84A", "PIC12F509"}, saved.PartsList.Select(Function(p) p.PartName))
         Assert.Equal(3, saved.Scripts.Count)
+
+        ' A part is still duplicated once every family is removed.
+        For Each name As String In Names("Device Families")
+            SelectNode("Device Families", 0)
+            MainForm.cmsRemoveRecord.PerformClick()
+        Next
+        SelectNode("Parts List", 0)
+        MainForm.cmsDuplicateRecord.PerformClick()
+        Assert.Equal({0UI, 5UI}, {Header.NumberFamilies, Header.NumberParts})
     End Sub
 
     <Fact>
     Public Sub RemoveTakesTheRecordOutOfTreeListAndSavedFile()
         Dim file As String = OpenFixture()
-        SelectNode("Parts List", 0)
-        MainForm.cmsRemoveRecord.PerformClick()
+        For Each group As String In {"Device Families", "Device Families", "Parts List"}
+            SelectNode(group, 0)
+            MainForm.cmsRemoveRecord.PerformClick()
+        Next
         SelectNode("Scripts", 1)
         MainForm.cmsRemoveRecord.PerformClick()
+        Assert.Empty(Names("Device Families"))
         Assert.Equal({"PIC16F628A", "PIC16F84A"}, Names("Parts List"))
         Assert.Equal({"Mr_ProgEntry"}, Names("Scripts"))
-        Assert.Equal({2UI, 1UI}, {Header.NumberParts, Header.NumberScripts})
+        Assert.Equal({0UI, 2UI, 1UI}, {Header.NumberFamilies, Header.NumberParts, Header.NumberScripts})
 
         MainForm.mnuSave.PerformClick()
         Dim saved As New DataFileAccess
+        saved.ReadDeviceFile(Fixture)
         saved.ReadDeviceFile(file)
+        Assert.Empty(saved.Families)
         Assert.Equal({"PIC16F628A", "PIC16F84A"}, saved.PartsList.Select(Function(p) p.PartName))
         Assert.Equal("Mr_ProgEntry", saved.Scripts.Single().ScriptName)
     End Sub

@@ -33,6 +33,12 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub SignExtendedRawValuesKeepTheirSign()
+        Assert.Equal(-2, CRawConvert.RawToInt32(-2))
+        Assert.Equal(-1.0F, CRawConvert.RawToFloat(&HBF800000))
+    End Sub
+
+    <Fact>
     Public Sub StringsOver127BytesTakeATwoByteLengthPrefix()
         Dim data As New DataFileAccess With {.FileData = New Byte(0) {}}
         Dim text(1021) As Byte
