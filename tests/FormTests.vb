@@ -51,6 +51,13 @@ Public Class FormTests
         Return MainForm.tvStructBrowser.SelectedNode
     End Function
 
+    Private Sub RemoveAll(ByVal group As String)
+        For Each name As String In Names(group)
+            SelectNode(group, 0)
+            MainForm.cmsRemoveRecord.PerformClick()
+        Next
+    End Sub
+
     ' Sets a field through its converter, then raises the grid's PropertyValueChanged as an edit in
     ' the grid does.
     Private Sub EditField(ByVal record As Object, ByVal field As String, ByVal text As String)
@@ -108,10 +115,7 @@ Public Class FormTests
         Assert.Equal(10, script.ScriptLength.value)
 
         ' A family is still renamed once every part is removed.
-        For Each name As String In Names("Parts List")
-            SelectNode("Parts List", 0)
-            MainForm.cmsRemoveRecord.PerformClick()
-        Next
+        RemoveAll("Parts List")
         EditField(SelectNode("Device Families", 0).LinkObj, "FamilyName", "Midrange")
         Assert.Equal("Midrange", GroupNode("Device Families").Nodes(0).Text)
     End Sub
@@ -167,10 +171,7 @@ Public Class FormTests
         Assert.Equal(3, saved.Scripts.Count)
 
         ' A part is still duplicated once every family is removed.
-        For Each name As String In Names("Device Families")
-            SelectNode("Device Families", 0)
-            MainForm.cmsRemoveRecord.PerformClick()
-        Next
+        RemoveAll("Device Families")
         SelectNode("Parts List", 0)
         MainForm.cmsDuplicateRecord.PerformClick()
         Assert.Equal({0UI, 5UI}, {Header.NumberFamilies, Header.NumberParts})
@@ -179,10 +180,9 @@ Public Class FormTests
     <Fact>
     Public Sub RemoveTakesTheRecordOutOfTreeListAndSavedFile()
         Dim file As String = OpenFixture()
-        For Each group As String In {"Device Families", "Device Families", "Parts List"}
-            SelectNode(group, 0)
-            MainForm.cmsRemoveRecord.PerformClick()
-        Next
+        RemoveAll("Device Families")
+        SelectNode("Parts List", 0)
+        MainForm.cmsRemoveRecord.PerformClick()
         SelectNode("Scripts", 1)
         MainForm.cmsRemoveRecord.PerformClick()
         Assert.Empty(Names("Device Families"))
