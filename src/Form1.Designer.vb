@@ -35,13 +35,13 @@ Partial Class Form1
         Me.mnuSave = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuSaveAs = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator
-        Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuRecentFiles = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuRecent1 = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuRecent2 = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuRecent3 = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuRecent4 = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripMenuItem4 = New System.Windows.Forms.ToolStripSeparator
-        Me.ExitToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuExit = New System.Windows.Forms.ToolStripMenuItem
         Me.HelpToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuHelp = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripSeparator
@@ -50,11 +50,11 @@ Partial Class Form1
         Me.dlgOpenFile = New System.Windows.Forms.OpenFileDialog
         Me.dlgSaveFile = New System.Windows.Forms.SaveFileDialog
         Me.ContextStripChangeNumberFormat = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.ToolStripMenuItem5 = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem6 = New System.Windows.Forms.ToolStripMenuItem
+        Me.DecimalToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.HexadecimalToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.BinaryToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ExportDeviceFileToXMLToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.ImportDeviceFileToXMLToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.ImportDeviceFileFromXMLToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator
         Me.ContextStripDuplicateRecord.SuspendLayout()
         Me.MenuStrip1.SuspendLayout()
@@ -111,7 +111,7 @@ Partial Class Form1
         '
         'FileToolStripMenuItem
         '
-        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuOpen, Me.ToolStripMenuItem2, Me.mnuSave, Me.mnuSaveAs, Me.ToolStripMenuItem1, Me.ExitToolStripMenuItem, Me.ToolStripMenuItem4, Me.ImportDeviceFileToXMLToolStripMenuItem, Me.ExportDeviceFileToXMLToolStripMenuItem, Me.ToolStripSeparator1, Me.ExitToolStripMenuItem1})
+        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuOpen, Me.ToolStripMenuItem2, Me.mnuSave, Me.mnuSaveAs, Me.ToolStripMenuItem1, Me.mnuRecentFiles, Me.ToolStripMenuItem4, Me.ImportDeviceFileFromXMLToolStripMenuItem, Me.ExportDeviceFileToXMLToolStripMenuItem, Me.ToolStripSeparator1, Me.mnuExit})
         Me.FileToolStripMenuItem.Name = "FileToolStripMenuItem"
         Me.FileToolStripMenuItem.Size = New System.Drawing.Size(37, 20)
         Me.FileToolStripMenuItem.Text = "&File"
@@ -146,12 +146,12 @@ Partial Class Form1
         Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
         Me.ToolStripMenuItem1.Size = New System.Drawing.Size(216, 6)
         '
-        'ExitToolStripMenuItem
+        'mnuRecentFiles
         '
-        Me.ExitToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuRecent1, Me.mnuRecent2, Me.mnuRecent3, Me.mnuRecent4})
-        Me.ExitToolStripMenuItem.Name = "ExitToolStripMenuItem"
-        Me.ExitToolStripMenuItem.Size = New System.Drawing.Size(219, 22)
-        Me.ExitToolStripMenuItem.Text = "Recent &Files"
+        Me.mnuRecentFiles.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuRecent1, Me.mnuRecent2, Me.mnuRecent3, Me.mnuRecent4})
+        Me.mnuRecentFiles.Name = "mnuRecentFiles"
+        Me.mnuRecentFiles.Size = New System.Drawing.Size(219, 22)
+        Me.mnuRecentFiles.Text = "Recent &Files"
         '
         'mnuRecent1
         '
@@ -182,12 +182,12 @@ Partial Class Form1
         Me.ToolStripMenuItem4.Name = "ToolStripMenuItem4"
         Me.ToolStripMenuItem4.Size = New System.Drawing.Size(216, 6)
         '
-        'ExitToolStripMenuItem1
+        'mnuExit
         '
-        Me.ExitToolStripMenuItem1.Name = "ExitToolStripMenuItem1"
-        Me.ExitToolStripMenuItem1.ShortcutKeys = CType((System.Windows.Forms.Keys.Alt Or System.Windows.Forms.Keys.X), System.Windows.Forms.Keys)
-        Me.ExitToolStripMenuItem1.Size = New System.Drawing.Size(219, 22)
-        Me.ExitToolStripMenuItem1.Text = "E&xit"
+        Me.mnuExit.Name = "mnuExit"
+        Me.mnuExit.ShortcutKeys = CType((System.Windows.Forms.Keys.Alt Or System.Windows.Forms.Keys.X), System.Windows.Forms.Keys)
+        Me.mnuExit.Size = New System.Drawing.Size(219, 22)
+        Me.mnuExit.Text = "E&xit"
         '
         'HelpToolStripMenuItem
         '
@@ -222,22 +222,22 @@ Partial Class Form1
         '
         'ContextStripChangeNumberFormat
         '
-        Me.ContextStripChangeNumberFormat.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem5, Me.ToolStripMenuItem6, Me.BinaryToolStripMenuItem})
-        Me.ContextStripChangeNumberFormat.Name = "ContextStripDuplicateRecord"
+        Me.ContextStripChangeNumberFormat.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DecimalToolStripMenuItem, Me.HexadecimalToolStripMenuItem, Me.BinaryToolStripMenuItem})
+        Me.ContextStripChangeNumberFormat.Name = "ContextStripChangeNumberFormat"
         Me.ContextStripChangeNumberFormat.Size = New System.Drawing.Size(143, 70)
         '
-        'ToolStripMenuItem5
+        'DecimalToolStripMenuItem
         '
-        Me.ToolStripMenuItem5.CheckOnClick = True
-        Me.ToolStripMenuItem5.Name = "ToolStripMenuItem5"
-        Me.ToolStripMenuItem5.Size = New System.Drawing.Size(142, 22)
-        Me.ToolStripMenuItem5.Text = "&Decimal"
+        Me.DecimalToolStripMenuItem.CheckOnClick = True
+        Me.DecimalToolStripMenuItem.Name = "DecimalToolStripMenuItem"
+        Me.DecimalToolStripMenuItem.Size = New System.Drawing.Size(142, 22)
+        Me.DecimalToolStripMenuItem.Text = "&Decimal"
         '
-        'ToolStripMenuItem6
+        'HexadecimalToolStripMenuItem
         '
-        Me.ToolStripMenuItem6.Name = "ToolStripMenuItem6"
-        Me.ToolStripMenuItem6.Size = New System.Drawing.Size(142, 22)
-        Me.ToolStripMenuItem6.Text = "&Hexadecimal"
+        Me.HexadecimalToolStripMenuItem.Name = "HexadecimalToolStripMenuItem"
+        Me.HexadecimalToolStripMenuItem.Size = New System.Drawing.Size(142, 22)
+        Me.HexadecimalToolStripMenuItem.Text = "&Hexadecimal"
         '
         'BinaryToolStripMenuItem
         '
@@ -251,11 +251,11 @@ Partial Class Form1
         Me.ExportDeviceFileToXMLToolStripMenuItem.Size = New System.Drawing.Size(219, 22)
         Me.ExportDeviceFileToXMLToolStripMenuItem.Text = "&Export Device File to XML..."
         '
-        'ImportDeviceFileToXMLToolStripMenuItem
+        'ImportDeviceFileFromXMLToolStripMenuItem
         '
-        Me.ImportDeviceFileToXMLToolStripMenuItem.Name = "ImportDeviceFileToXMLToolStripMenuItem"
-        Me.ImportDeviceFileToXMLToolStripMenuItem.Size = New System.Drawing.Size(234, 22)
-        Me.ImportDeviceFileToXMLToolStripMenuItem.Text = "&Import Device File from XML..."
+        Me.ImportDeviceFileFromXMLToolStripMenuItem.Name = "ImportDeviceFileFromXMLToolStripMenuItem"
+        Me.ImportDeviceFileFromXMLToolStripMenuItem.Size = New System.Drawing.Size(234, 22)
+        Me.ImportDeviceFileFromXMLToolStripMenuItem.Text = "&Import Device File from XML..."
         '
         'ToolStripSeparator1
         '
@@ -290,12 +290,12 @@ Partial Class Form1
     Friend WithEvents mnuSave As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuSaveAs As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRecentFiles As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuRecent1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuRecent2 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuRecent3 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuRecent4 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ExitToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuExit As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
@@ -308,10 +308,10 @@ Partial Class Form1
     Friend WithEvents mnuCopyrightNotice As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ContextStripChangeNumberFormat As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DecimalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HexadecimalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BinaryToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ImportDeviceFileToXMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportDeviceFileFromXMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExportDeviceFileToXMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
 

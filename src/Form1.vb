@@ -203,7 +203,7 @@ Public Class Form1
     ''' A right-click first selects the node under the pointer, so the context menu acts on that
     ''' node rather than on the one selected before.
     ''' </summary>
-    Private Sub tvStructBrowser_MouseDown1(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvStructBrowser.MouseDown
+    Private Sub tvStructBrowser_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvStructBrowser.MouseDown
         Dim LinkedNode As LeafInfoNode
         If e.Button = Windows.Forms.MouseButtons.Right Then
             LinkedNode = tvStructBrowser.GetNodeAt(e.Location)
@@ -314,7 +314,7 @@ Public Class Form1
         mnuRecent4.Enabled = My.Settings.RecentFiles(3).Length > 0
     End Sub
 
-    Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
+    Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
         Me.Close()
     End Sub
 
@@ -415,7 +415,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub ImportDeviceFileToXMLToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportDeviceFileToXMLToolStripMenuItem.Click
+    Private Sub ImportDeviceFileFromXMLToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportDeviceFileFromXMLToolStripMenuItem.Click
         Dim mySerializer As System.Xml.Serialization.XmlSerializer
         Dim myFileStream As System.IO.FileStream
         Dim myData As DataFileAccess

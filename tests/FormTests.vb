@@ -214,7 +214,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub ExitClosesTheWindow()
-        MainForm.ExitToolStripMenuItem1.PerformClick()
+        MainForm.mnuExit.PerformClick()
         Assert.True(MainForm.IsDisposed)
     End Sub
 End Class
