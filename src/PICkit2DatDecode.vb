@@ -544,26 +544,26 @@ Public Module PICkit2DatDecode
         End Function
         Public Function ReadValue(ByRef variable As Int16) As Boolean
             If FilePointer + 2 > FileData.Length Then Return False
-            variable = CRawConvert.RawToInt16(CLng(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256))
+            variable = CRawConvert.RawToInt16(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256)
             FilePointer += 2
             Return True
         End Function
         Public Function ReadValue(ByRef variable As UInt16) As Boolean
             If FilePointer + 2 > FileData.Length Then Return False
             ' Little-endian: bytes 0x34, 0x12 give 0x34 + 0x12 * 256 = 0x1234.
-            variable = CRawConvert.RawToUInt16(CLng(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256))
+            variable = CRawConvert.RawToUInt16(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256)
             FilePointer += 2
             Return True
         End Function
         Public Function ReadValue(ByRef variable As uint16_t) As Boolean
             If FilePointer + 2 > FileData.Length Then Return False
-            variable.value = CRawConvert.RawToUInt16(CLng(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256))
+            variable.value = CRawConvert.RawToUInt16(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256)
             FilePointer += 2
             Return True
         End Function
         Public Function ReadValue(ByRef variable As Int32) As Boolean
             If FilePointer + 4 > FileData.Length Then Return False
-            variable = CRawConvert.RawToInt32(CType(CDec(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256 + CInt(FileData(FilePointer + 2)) * 256 * 256) + CDec(CInt(FileData(FilePointer + 3)) * 256) * 256 * 256, Long))
+            variable = CRawConvert.RawToInt32(FileData(FilePointer) + CInt(FileData(FilePointer + 1)) * 256 + CInt(FileData(FilePointer + 2)) * 256 * 256 + CLng(FileData(FilePointer + 3)) * 256 * 256 * 256)
             FilePointer += 4
             Return True
         End Function
@@ -599,7 +599,6 @@ Public Module PICkit2DatDecode
         ''' </summary>
         Public Function ReadDeviceFile(ByVal DatFilename As String)
             Dim i As Integer
-            Dim ReadFileOK As Boolean = False
 
             If Not IO.File.Exists(DatFilename) Then
                 MsgBox("Could not find file " & DatFilename)
@@ -779,8 +778,7 @@ Public Module PICkit2DatDecode
                 Next
                 readString(Scripts(i).m_Comment)
             Next i
-            ReadFileOK = True
-            Return ReadFileOK
+            Return True
         End Function
 
         ''' <summary>
@@ -823,7 +821,6 @@ Public Module PICkit2DatDecode
         '------------------------------------------------------------------   Writing functions    -----------------------------------------------------------------------------
         Public Function WriteDeviceFile(ByVal DatFilename As String)
             Dim i As Integer
-            Dim WriteFileOK As Boolean = False
 
             If FileData Is Nothing Then MsgBox("File is not loaded") : Return False
             If FileData.Length <= 0 Then MsgBox("File is not loaded") : Return False
@@ -988,8 +985,7 @@ Public Module PICkit2DatDecode
                 Next
                 writeString(Scripts(i).m_Comment)
             Next i
-            WriteFileOK = CommitFileDataToFile(DatFilename)
-            Return WriteFileOK
+            Return CommitFileDataToFile(DatFilename)
         End Function
         Public Function CommitFileDataToFile(ByVal filename As String)
             ' Trims the buffer to exactly the bytes written, dropping WriteByte's growth slack and
@@ -1051,8 +1047,7 @@ Public Module PICkit2DatDecode
             WriteValue(value.value)
         End Sub
         Public Sub WriteValue(ByVal value As Single)
-            Dim temp As UInt32 = CRawConvert.FloatToRaw(value)
-            WriteValue(temp)
+            WriteValue(CRawConvert.FloatToRaw(value))
         End Sub
 
         ' WriteString requires length of string to precede bytes in file
@@ -1132,7 +1127,7 @@ Public Module PICkit2DatDecode
             Dim i As Int16
             Dim strBytes(15) As Byte
             For i = 15 To 0 Step -1
-                strBytes(i) = CByte((x And 1) + CInt(AscW("0"c)))
+                strBytes(i) = CByte((x And 1) + AscW("0"c))
                 x = x \ 2
             Next
             Return "%" & ByteArrayToStr(strBytes)
